@@ -1,0 +1,45 @@
+Imports Extensibility
+Imports Microsoft.Office.Core
+Imports Excel = Microsoft.Office.Interop.Excel
+
+''' <summary>
+''' Plays Excel's part of loading an add-in: its first argument names the part, which it starts as
+''' Excel would; it prints what Excel would then show and shuts the part down as Excel would.
+''' </summary>
+Module Host
+
+    Sub Main(args As String())
+        Select Case args(0)
+            Case "K14_01"
+                AddIn()
+        End Select
+    End Sub
+
+    ''' <summary>Excel with one workbook loads the COM add-in at startup and unloads it on exit.</summary>
+    Sub AddIn()
+        Dim app As New Excel.Application()
+        app.Workbooks.Add()
+        Dim connection As IDTExtensibility2 = CreateObject("K14_01.AddIn")
+        connection.OnConnection(app, ext_ConnectMode.ext_cm_Startup, Nothing, Nothing)
+        PrintBar(app.CommandBars("K14_01"))
+        connection.OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, Nothing)
+    End Sub
+
+    ''' <summary>The bar's controls; a list's entries with the selected one marked *.</summary>
+    Sub PrintBar(bar As CommandBar)
+        Console.WriteLine($"Leiste {bar.Name} ({bar.Position}, sichtbar: {bar.Visible})")
+        For i = 1 To bar.Controls.Count
+            Dim control = bar.Controls(i)
+            Console.Write($"  {control.Type} ""{control.Caption}""")
+            Dim button = TryCast(control, CommandBarButton)
+            If button IsNot Nothing Then Console.WriteLine($" FaceId {button.FaceId}")
+            Dim box = TryCast(control, CommandBarComboBox)
+            If box Is Nothing Then Continue For
+            Console.WriteLine($", {box.ListCount} Einträge")
+            For entry = 1 To box.ListCount
+                Console.WriteLine($"    {If(entry = box.ListIndex, "*", " ")} {box.List(entry)}")
+            Next
+        Next
+    End Sub
+
+End Module
