@@ -12,6 +12,8 @@ Module Host
         Select Case args(0)
             Case "K14_01"
                 AddIn()
+            Case "K14_02"
+                CodeBehind(args.Skip(1).DefaultIfEmpty("Tabelle1").ToArray())
         End Select
     End Sub
 
@@ -23,6 +25,19 @@ Module Host
         connection.OnConnection(app, ext_ConnectMode.ext_cm_Startup, Nothing, Nothing)
         PrintBar(app.CommandBars("K14_01"))
         connection.OnDisconnection(ext_DisconnectMode.ext_dm_HostShutdown, Nothing)
+    End Sub
+
+    ''' <summary>
+    ''' Excel opens a workbook with these worksheets: the loader starts its code-behind, then the
+    ''' workbook's Open event builds the bar. Excel then closes it.
+    ''' </summary>
+    Sub CodeBehind(sheetNames As String())
+        Dim app As New Excel.Application()
+        Dim code As New K14_02.OfficeCodeBehind()
+        Dim book = app.Workbooks.Open("K14_02.xls", sheetNames, Sub(wb) code._Startup(app, wb))
+        PrintBar(app.CommandBars("K14_02"))
+        book.Close()
+        code._Shutdown()
     End Sub
 
     ''' <summary>The bar's controls; a list's entries with the selected one marked *.</summary>
