@@ -1,5 +1,6 @@
 Imports Extensibility
 Imports Microsoft.Office.Core
+Imports Microsoft.Office.Interop.SmartTag
 Imports Excel = Microsoft.Office.Interop.Excel
 
 ''' <summary>
@@ -14,6 +15,8 @@ Module Host
                 AddIn()
             Case "K14_02"
                 CodeBehind(args.Skip(1).DefaultIfEmpty("Tabelle1").ToArray())
+            Case "K14_03"
+                SmartTags(String.Join(" ", args.Skip(1)))
         End Select
     End Sub
 
@@ -38,6 +41,27 @@ Module Host
         PrintBar(app.CommandBars("K14_02"))
         book.Close()
         code._Shutdown()
+    End Sub
+
+    ''' <summary>
+    ''' Excel makes the recognizer and the action by their ProgIds, lets the recognizer look at a
+    ''' cell's text and offers the verbs of each tag that it commits.
+    ''' </summary>
+    Sub SmartTags(text As String)
+        Dim recognizer As ISmartTagRecognizer2 = CreateObject("K14_03.SmartTagRecognizer")
+        Dim action As Object = CreateObject("K14_03.SmartTagAction")
+        Dim verbs As ISmartTagAction = action, verbs2 As ISmartTagAction2 = action
+        recognizer.SmartTagInitialize("Excel")
+        verbs2.SmartTagInitialize("Excel")
+        Dim site As New RecognizerSite()
+        recognizer.Recognize2(text, IF_TYPE.IF_TYPE_CELL, 1031, site, "Excel", Nothing)
+        For Each tag In site.Committed
+            Console.WriteLine($"{tag.Name} ab {tag.Start}, Länge {tag.Length}")
+            For index = 1 To verbs.VerbCount(tag.Name)
+                Dim id = verbs.VerbID(tag.Name, index)
+                Console.WriteLine($"  {id} {verbs2.VerbCaptionFromID2(id, "Excel", 1031, tag.Properties, text, "", Nothing)}")
+            Next
+        Next
     End Sub
 
     ''' <summary>The bar's controls; a list's entries with the selected one marked *.</summary>
