@@ -1,3 +1,4 @@
+Imports System.IO
 Imports Extensibility
 Imports Microsoft.Office.Core
 Imports Microsoft.Office.Interop.SmartTag
@@ -8,6 +9,7 @@ Imports Excel = Microsoft.Office.Interop.Excel
 ''' Excel would; it prints what Excel would then show and shuts the part down as Excel would.
 ''' </summary>
 Module Host
+    Private Const DefaultType = "http://schemas.microsoft.com/office/smartdocuments/2003#default"
 
     Sub Main(args As String())
         Select Case args(0)
@@ -17,6 +19,8 @@ Module Host
                 CodeBehind(args.Skip(1).DefaultIfEmpty("Tabelle1").ToArray())
             Case "K14_03"
                 SmartTags(String.Join(" ", args.Skip(1)))
+            Case "K14_04"
+                SmartDocument("K14_04.clsK14_04", "K14_04")
         End Select
     End Sub
 
@@ -60,6 +64,40 @@ Module Host
             For index = 1 To verbs.VerbCount(tag.Name)
                 Dim id = verbs.VerbID(tag.Name, index)
                 Console.WriteLine($"  {id} {verbs2.VerbCaptionFromID2(id, "Excel", 1031, tag.Properties, text, "", Nothing)}")
+            Next
+        Next
+    End Sub
+
+    ''' <summary>
+    ''' Excel makes the smart document's class for a workbook attached to its solution, hands it the
+    ''' solution folder and builds the task pane from it: each XML type's caption and its controls,
+    ''' with their help and radio entries.
+    ''' </summary>
+    Sub SmartDocument(progId As String, folder As String)
+        Dim book As Object = New Excel.Application().Workbooks.Add()
+        Dim cell As Object = book.Worksheets(1).Range("B2")
+        Dim doc As ISmartDocument = CreateObject(progId)
+        doc.SmartDocInitialize("Excel", book, Path.Combine(AppDomain.CurrentDomain.BaseDirectory, folder), "")
+        For typeId = 1 To doc.SmartDocXmlTypeCount
+            Dim typeName = doc.SmartDocXmlTypeName(typeId)
+            Dim target = If(typeName = DefaultType, book, cell)
+            Console.WriteLine(doc.SmartDocXmlTypeCaption(typeId, 1031))
+            For index = 1 To doc.ControlCount(typeName)
+                Dim id = doc.ControlID(typeName, index)
+                Dim type = doc.ControlTypeFromID(id, "Excel", 1031)
+                Console.WriteLine($"  {id} {type} {doc.ControlCaptionFromID(id, "Excel", 1031, "", "", target)}")
+                Dim props As New PropertyBag()
+                If type = C_TYPE.C_TYPE_HELP OrElse type = C_TYPE.C_TYPE_HELPURL Then
+                    Dim content As String = Nothing
+                    doc.PopulateHelpContent(id, "Excel", 1031, "", "", target, props, content)
+                    Console.WriteLine($"    {content} (ExpandHelp: {props.Read("ExpandHelp")})")
+                ElseIf type = C_TYPE.C_TYPE_RADIOGROUP Then
+                    Dim entries As Array = New String(20) {}, count = 0, selected = 0
+                    doc.PopulateRadioGroup(id, "Excel", 1031, "", "", target, props, entries, count, selected)
+                    For entry = 1 To count
+                        Console.WriteLine($"    ( ) {entries(entry)}")
+                    Next
+                End If
             Next
         Next
     End Sub

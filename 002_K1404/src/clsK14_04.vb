@@ -55,9 +55,9 @@ Public Class clsK14_04
                                    ByVal SolutionPath As String, _
                                    ByVal SolutionRegKeyRoot As String) _
        Implements ISmartDocument.SmartDocInitialize
-        ' Kept as a folder prefix: Hilfe.htm, bestellung.xml and reset.xml are appended to it with
-        ' no separator, so the path must already end with one.
-        cstrSolutionDir = SolutionPath
+        ' Office passes the folder without a trailing separator; one is added so that Hilfe.htm,
+        ' bestellung.xml and reset.xml can be appended to it directly.
+        cstrSolutionDir = SolutionPath + "\"
     End Sub
 
     ''' <summary>
