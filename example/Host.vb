@@ -21,6 +21,8 @@ Module Host
                 SmartTags(String.Join(" ", args.Skip(1)))
             Case "K14_04"
                 SmartDocument("K14_04.clsK14_04", "K14_04")
+            Case "diffkalk"
+                SmartDocument("clsCalcNET.clsCalc", "diffkalk")
         End Select
     End Sub
 
