@@ -64,7 +64,7 @@ Namespace Microsoft.Office.Interop.Excel
         End Property
 
         Public Function GetEnumerator() As IEnumerator Implements IEnumerable.GetEnumerator
-            Return List.ToList().GetEnumerator()
+            Return List.GetEnumerator()
         End Function
 
         ''' <summary>A new workbook with one worksheet, made the active one, then NewWorkbook.</summary>
