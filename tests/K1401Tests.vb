@@ -40,6 +40,16 @@ Public Class K1401Tests
     End Sub
 
     <Fact>
+    Public Sub ConnectWithNoWorkbookOpenLeavesTheListEmptyUntilTheButtonAddsOne()
+        Connect()
+        Assert.Empty(Entries(List()))
+
+        Button().Execute()
+        Assert.Equal({"Mappe1"}, Entries(List()))
+        Assert.Equal(1, List().ListIndex)
+    End Sub
+
+    <Fact>
     Public Sub TheButtonAddsTaggedWorkbooksAndSelectsTheNewest()
         App.Workbooks.Add()
         Connect()

@@ -97,7 +97,8 @@ Public Class clsAddIn : Implements Extensibility.IDTExtensibility2
             End Try
         Next
 
-        activeString = applicationObject.ActiveWorkbook.Name
+        ' With no workbook open (at startup) there is no active one to select.
+        If applicationObject.ActiveWorkbook IsNot Nothing Then activeString = applicationObject.ActiveWorkbook.Name
 
         ' List is 1-based. If the active workbook is untagged, active stays 0 and no item is
         ' selected.
