@@ -41,6 +41,14 @@ Public Class K1402Tests
     End Sub
 
     <Fact>
+    Public Sub OrdnenRefreshesTheListWhenTheFirstSheetIsAlreadyActive()
+        Open("A", "C", "B")
+        Bar().Controls(1).Execute()
+
+        Assert.Equal({"A", "B", "C"}, Entries(List()))
+    End Sub
+
+    <Fact>
     Public Sub ChoosingAnEntryActivatesThatSheetAndTheSelectionFollows()
         Open("C", "A", "B")
         List().ListIndex = 3

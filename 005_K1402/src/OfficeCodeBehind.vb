@@ -94,14 +94,16 @@ Public Class OfficeCodeBehind
 		Dim sheet As EE.Worksheet
 		For Each sheet In ThisWorkbook.Worksheets
 			cbp.AddItem(sheet.Name)
+			' ListIndex is 1-based and counts the worksheets alone, while the sheet Index counts chart
+			' sheets too, so the active sheet's entry is selected by its place in this list.
+			If sheet Is ThisWorkbook.ActiveSheet Then cbp.ListIndex = cbp.ListCount
 		Next sheet
-		' ListIndex is 1-based like the sheet Index, so the active sheet's entry is selected.
-		cbp.ListIndex = ThisWorkbook.ActiveSheet.index
     End Sub
     
     Private Sub cbp_Change(ByVal Ctrl As Microsoft.Office.Core.CommandBarComboBox) Handles cbp.Change
-		' The 1-based ListIndex picks the worksheet at the same position.
-		ThisWorkbook.Worksheets(cbp.ListIndex).activate
+		' The 1-based ListIndex picks the worksheet at the same position; typed text that is no
+		' entry leaves it 0 and picks none.
+		If cbp.ListIndex > 0 Then ThisWorkbook.Worksheets(cbp.ListIndex).activate
 	End Sub
 
 	Private Sub cbb_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles cbb.Click
@@ -110,8 +112,9 @@ Public Class OfficeCodeBehind
 		Dim names As Array = Array.CreateInstance(GetType(String), ThisWorkbook.Worksheets.Count)
 		Dim s As EE.Worksheet
 		For Each s In ThisWorkbook.Worksheets
-			' Index is 1-based, so the first sheet goes into slot 0.
-			names(s.index - 1) = s.name
+			' Index counts chart sheets too, so the worksheets are counted here, the first in slot 0.
+			names(i) = s.name
+			i += 1
 		Next s
 		Array.Sort(names)
 		' Each sorted name is moved after the current last sheet, so after n moves the order is
@@ -120,6 +123,8 @@ Public Class OfficeCodeBehind
 			ThisWorkbook.Worksheets(names(i - 1)).move(after := ThisWorkbook.Worksheets(n))
 		Next i
 		ThisWorkbook.Worksheets(1).activate
+		' Activating the sheet that is already active raises no event, so the list is refilled here.
+		FillComboBox()
 	End Sub
 
 End Class
