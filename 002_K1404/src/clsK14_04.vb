@@ -67,7 +67,7 @@ Public Class clsK14_04
     Private ReadOnly Property SmartDocXmlTypeCount() _
                     As Integer Implements ISmartDocument.SmartDocXmlTypeCount
         Get
-            ' Must equal the number of cases in SmartDocXmlTypes. Type IDs are requested from 1 up
+            ' Must equal the number of cases in SmartDocXmlTypeName. Type IDs are requested from 1 up
             ' to this count, and an ID without a case returns Nothing.
             Return cintNumberOfTypeNames
         End Get
@@ -77,7 +77,7 @@ Public Class clsK14_04
     ''' Property that returns the XML type name
     ''' corresponding to the specified index.
     ''' </summary>
-    Private ReadOnly Property SmartDocXmlTypes(ByVal XMLTypeID As Integer) _
+    Private ReadOnly Property SmartDocXmlTypeName(ByVal XMLTypeID As Integer) _
                      As String Implements ISmartDocument.SmartDocXmlTypeName
         Get
             ' Type IDs start at 1. The names returned here are the same constants compared in
@@ -100,7 +100,7 @@ Public Class clsK14_04
     End Property
 
 
-    Private ReadOnly Property SmartDocXmlCaptionNames(ByVal XMLTypeID As Integer, _
+    Private ReadOnly Property SmartDocXmlTypeCaption(ByVal XMLTypeID As Integer, _
           ByVal LocaleID As Integer) As String Implements _
                                               ISmartDocument.SmartDocXmlTypeCaption
 
@@ -124,7 +124,7 @@ Public Class clsK14_04
     '''  Property that returns the number of controls
     '''  for the specified XML type name.
     ''' </summary>
-    Private ReadOnly Property SmartDocLookupXMLTypeID(ByVal XMLTypeName As String) As Integer _
+    Private ReadOnly Property ControlCount(ByVal XMLTypeName As String) As Integer _
                                             Implements ISmartDocument.ControlCount
         Get
             ' These counts fix which control indexes are requested: three for each order-detail
@@ -150,7 +150,7 @@ Public Class clsK14_04
     ''' specified XML type associated with the control and 
     ''' the index of the control.
     ''' </summary>
-    Private ReadOnly Property SmartDocLookupControlID(ByVal XMLTypeName As String, _
+    Private ReadOnly Property ControlID(ByVal XMLTypeName As String, _
                                  ByVal ControlIndex As Integer) As Integer _
                                                Implements ISmartDocument.ControlID
         Get
@@ -207,7 +207,7 @@ Public Class clsK14_04
     ''' <summary>
     ''' Returns the name of a control based on its control ID
     ''' </summary>
-    Private ReadOnly Property SmartDocGetControlName(ByVal ControlID As Integer) _
+    Private ReadOnly Property ControlNameFromID(ByVal ControlID As Integer) _
                As String Implements ISmartDocument.ControlNameFromID
         Get
             ' Control IDs are unique across all types, so this prefix gives every control a
@@ -219,7 +219,7 @@ Public Class clsK14_04
     ''' <summary>
     ''' Returns a description for a control based on its control id
     ''' </summary>
-    Private ReadOnly Property SmartDocGetControlDescription(ByVal ControlID As Integer, _
+    Private ReadOnly Property ControlCaptionFromID(ByVal ControlID As Integer, _
                    ByVal ApplicationName As String, _
                    ByVal LocaleID As Integer, _
                    ByVal bstrText As String, _

@@ -82,7 +82,7 @@ Public Class clsCalc
     '------------------------------------------------------------------------------  
     ' Return XMLTypeName associated with an XMLTypeID  
     '------------------------------------------------------------------------------  
-    Private ReadOnly Property Namespace1(ByVal XMLTypeID As Int32) As String _
+    Private ReadOnly Property SmartDocXmlTypeName(ByVal XMLTypeID As Int32) As String _
     Implements ISmartDocument.SmartDocXmlTypeName
         Get
             ' Type IDs are 1-based. An ID outside 1..4 falls through and returns Nothing.
@@ -102,7 +102,7 @@ Public Class clsCalc
     '------------------------------------------------------------------------------  
     ' Return XML namespace description 
     '------------------------------------------------------------------------------  
-    Private ReadOnly Property Namespace2(ByVal XMLTypeID As Int32, ByVal LocaleID As Integer) As String _
+    Private ReadOnly Property SmartDocXmlTypeCaption(ByVal XMLTypeID As Int32, ByVal LocaleID As Integer) As String _
     Implements ISmartDocument.SmartDocXmlTypeCaption
         Get
             ' Captions follow the same ID order as the type names above, so the two lists must be
@@ -123,7 +123,7 @@ Public Class clsCalc
     '------------------------------------------------------------------------------  
     ' Return the number of controls associated with an XMLTypeName  
     '------------------------------------------------------------------------------  
-    Private ReadOnly Property SmartDocXmlTypeFromName1(ByVal XMLTypeName As String) As Int32 _
+    Private ReadOnly Property ControlCount(ByVal XMLTypeName As String) As Int32 _
     Implements ISmartDocument.ControlCount
         Get
             ' These counts set the ControlIndex range passed to ControlID. With the offsets there,
@@ -148,7 +148,7 @@ Public Class clsCalc
     ' Return ControlID associated with a combination of XMLTypeName and ControlIndex 'Index of child element Variabilität im typename Schema
     'diese Funktion wird immer aufgrufen, wenn ein Element im Formular geklickt wird und gibt die ID von diesem Element zurück
     '------------------------------------------------------------------------------  
-    Private ReadOnly Property SmartDocControlID1(ByVal XMLTypeName As String, ByVal ControlIndex As Int32) As Int32 _
+    Private ReadOnly Property ControlID(ByVal XMLTypeName As String, ByVal ControlIndex As Int32) As Int32 _
     Implements ISmartDocument.ControlID
         Get
 
@@ -210,7 +210,7 @@ Public Class clsCalc
     '------------------------------------------------------------------------------ 
     ' Name for Control
     '------------------------------------------------------------------------------ 
-    Private ReadOnly Property InvokeLabel(ByVal ControlID As Integer) As String _
+    Private ReadOnly Property ControlNameFromID(ByVal ControlID As Integer) As String _
     Implements ISmartDocument.ControlNameFromID
         Get
             ' Unique because control IDs are unique, for example 102 gives "diffkalk102".
@@ -222,7 +222,7 @@ Public Class clsCalc
     ''' Keyed by the same IDs as ControlTypeFromID. A new control needs an entry in both, or it
     ''' returns Nothing for its caption.
     ''' </summary>
-    Private ReadOnly Property InvokeLabel1(ByVal ControlID As Int32, ByVal ApplicationName As String, ByVal LocaleID As Int32, ByVal bstrText As String, ByVal bstrXML As String, ByVal Target As Object) As String _
+    Private ReadOnly Property ControlCaptionFromID(ByVal ControlID As Int32, ByVal ApplicationName As String, ByVal LocaleID As Int32, ByVal bstrText As String, ByVal bstrXML As String, ByVal Target As Object) As String _
     Implements ISmartDocument.ControlCaptionFromID
         Get
             Select Case ControlID
