@@ -27,7 +27,7 @@ Public Class clsK14_04
           cstrProzenteNamespace & "#Skonto"
 
     Const cintNumberOfTypeNames As Int16 = 6
-    Private cstrSolutionDir As String
+    Private strSolutionDir As String
 
     ''' <summary>
     ''' Called when repaint of ActionPanes is completed
@@ -57,7 +57,7 @@ Public Class clsK14_04
        Implements ISmartDocument.SmartDocInitialize
         ' Office passes the folder without a trailing separator; one is added so that Hilfe.htm,
         ' bestellung.xml and reset.xml can be appended to it directly.
-        cstrSolutionDir = SolutionPath + "\"
+        strSolutionDir = SolutionPath + "\"
     End Sub
 
     ''' <summary>
@@ -271,7 +271,7 @@ Public Class clsK14_04
                 ' Control 1 is a C_TYPE_HELPURL, so Content is a file path rather than HTML. It
                 ' starts expanded, while the short inline help of 103, 203 and 303 starts
                 ' collapsed.
-                Content = cstrSolutionDir & "Hilfe.htm"
+                Content = strSolutionDir & "Hilfe.htm"
                 
                 Props.Write("ExpandHelp", "True")
             Case 103, 203, 303
@@ -511,13 +511,13 @@ Public Class clsK14_04
                 ' appends.
                 Target.parent.parent. _
                        XmlMaps("Bestellungen_Zuordnung"). _
-                       Import(cstrSolutionDir & "bestellung.xml", True)
+                       Import(strSolutionDir & "bestellung.xml", True)
             Case 102, 202, 302
                 ' Reset works the same way as loading, importing reset.xml over the mapped cells
                 ' instead of the order data.
                 Target.parent.parent. _
                        XmlMaps("Bestellungen_Zuordnung"). _
-                       Import(cstrSolutionDir & "reset.xml", True)
+                       Import(strSolutionDir & "reset.xml", True)
             Case 401
                 ' The rate is written as a fraction, so 16 % becomes 0.16 and 7 % becomes 0.07;
                 ' 403 writes 0 for no VAT.

@@ -36,7 +36,7 @@ Public Class clsCalc
     ''' Filled in by SmartDocInitialize and empty before it. The trailing backslash lets file names
     ''' be appended directly, for example "...\Hilfe.htm".
     ''' </summary>
-    Private cstrSolutionDir As String
+    Private strSolutionDir As String
 
     '*************************************************************************************
     'Implementation of the ISmartDocument interface
@@ -63,7 +63,7 @@ Public Class clsCalc
     Private Sub SmartDocInitialize(ByVal ApplicationName As String, ByVal Document As Object, ByVal SolutionPath As String, ByVal SolutionRegKeyRoot As String) Implements ISmartDocument.SmartDocInitialize
 
         ' Adjust Solution Paths
-        cstrSolutionDir = SolutionPath + "\"
+        strSolutionDir = SolutionPath + "\"
 
     End Sub
 
@@ -256,7 +256,7 @@ Public Class clsCalc
 
         Select Case ControlID
             Case 5
-                Content = cstrSolutionDir & "Hilfe.htm"
+                Content = strSolutionDir & "Hilfe.htm"
                 ' Writes ExpandHelp as False so this help text starts collapsed.
                 Props.Write("ExpandHelp", "False")
             Case 101
@@ -401,17 +401,17 @@ Public Class clsCalc
             Case 1 'Videoanlage einfügen
                 ' The map name must match the XML map in the workbook exactly. The True argument
                 ' overwrites the data currently mapped.
-                Target.XmlMaps("inputData_Zuordnung").Import(cstrSolutionDir & "inputVideoanlage.xml", True)
+                Target.XmlMaps("inputData_Zuordnung").Import(strSolutionDir & "inputVideoanlage.xml", True)
             Case 2 'Fehlerbeispiel einfügen
-                Target.XmlMaps("inputData_Zuordnung").Import(cstrSolutionDir & "Fehlerbeispiel.xml", True)
+                Target.XmlMaps("inputData_Zuordnung").Import(strSolutionDir & "Fehlerbeispiel.xml", True)
             Case 3 'Alle Eingaben löschen
                 ' Clearing works by importing inputReset.xml over the current data, so the content
                 ' of that file defines the cleared state.
-                Target.XmlMaps("inputData_Zuordnung").Import(cstrSolutionDir & "inputReset.xml", True)
+                Target.XmlMaps("inputData_Zuordnung").Import(strSolutionDir & "inputReset.xml", True)
             Case 4 'Output exportieren
                 ' Writes into the solution folder and overwrites outputBeispiel.xml from any
                 ' earlier export.
-                Target.XmlMaps("outputData_Zuordnung").Export(cstrSolutionDir & "outputBeispiel.xml", True)
+                Target.XmlMaps("outputData_Zuordnung").Export(strSolutionDir & "outputBeispiel.xml", True)
                 MsgBox("Export durchgeführt.")
             Case 301 'Des Autors Homepage
                 objIE = CreateObject("Internetexplorer.Application")
