@@ -2,11 +2,11 @@ Option Strict Off
 Option Explicit On
 
 Imports VB = Microsoft.VisualBasic
-Imports EE = Microsoft.Office.Interop.Excel
+Imports Excel = Microsoft.Office.Interop.Excel
 
 Public Class OfficeCodeBehind
-    Friend WithEvents ThisWorkbook As EE.Workbook
-	Friend WithEvents ThisApplication As EE.Application
+    Friend WithEvents ThisWorkbook As Excel.Workbook
+	Friend WithEvents ThisApplication As Excel.Application
 	Friend cb As Microsoft.Office.Core.CommandBar
 	Friend WithEvents cbb As Microsoft.Office.Core.CommandBarButton
 	Friend WithEvents cbp As Microsoft.Office.Core.CommandBarComboBox
@@ -26,9 +26,9 @@ Public Class OfficeCodeBehind
 		FindControl = FindControl(name, ThisWorkbook.ActiveSheet)
 	End Function
 	
-	Public Function FindControl(ByVal name As String, ByVal sheet As EE.Worksheet) As Object
+	Public Function FindControl(ByVal name As String, ByVal sheet As Excel.Worksheet) As Object
 		Try
-			Dim oleobj As EE.OLEObject = sheet.OLEObjects(name)
+			Dim oleobj As Excel.OLEObject = sheet.OLEObjects(name)
 			FindControl = oleobj.object
 		Catch ex As Exception
 			FindControl = Nothing
@@ -60,11 +60,11 @@ Public Class OfficeCodeBehind
 		Cancel = False
 	End Sub
 
-	Private Sub ThisApplication_WindowDeactivate(ByVal Wb As EE.Workbook, ByVal Wn As EE.Window) Handles ThisApplication.WindowDeactivate
+	Private Sub ThisApplication_WindowDeactivate(ByVal Wb As Excel.Workbook, ByVal Wn As Excel.Window) Handles ThisApplication.WindowDeactivate
 		If Wb Is ThisWorkbook Then cb.Enabled = False
 	End Sub
 
-	Private Sub ThisApplication_WindowActivate(ByVal Wb As EE.Workbook, ByVal Wn As EE.Window) Handles ThisApplication.WindowActivate
+	Private Sub ThisApplication_WindowActivate(ByVal Wb As Excel.Workbook, ByVal Wn As Excel.Window) Handles ThisApplication.WindowActivate
 		If Wb Is ThisWorkbook Then cb.Enabled = True Else cb.Enabled = False
 	End Sub
 
@@ -80,7 +80,7 @@ Public Class OfficeCodeBehind
 		Try
 			' The conversion fails for a sheet that is not a worksheet, and that sheet is deleted.
 			' Finally refreshes the list in both cases.
-			Dim dummy As EE.Worksheet = Sh
+			Dim dummy As Excel.Worksheet = Sh
 		Catch ex As Exception
 			MsgBox("Nur Arbeitsblätter erlaubt")
 			Sh.delete
@@ -91,7 +91,7 @@ Public Class OfficeCodeBehind
     
     Public  Sub FillComboBox()
 		cbp.Clear()
-		Dim sheet As EE.Worksheet
+		Dim sheet As Excel.Worksheet
 		For Each sheet In ThisWorkbook.Worksheets
 			cbp.AddItem(sheet.Name)
 			' ListIndex is 1-based and counts the worksheets alone, while the sheet Index counts chart
@@ -110,7 +110,7 @@ Public Class OfficeCodeBehind
 		Dim i as integer
 		Dim n As Object = ThisWorkbook.Worksheets.Count
 		Dim names As Array = Array.CreateInstance(GetType(String), ThisWorkbook.Worksheets.Count)
-		Dim s As EE.Worksheet
+		Dim s As Excel.Worksheet
 		For Each s In ThisWorkbook.Worksheets
 			' Index counts chart sheets too, so the worksheets are counted here, the first in slot 0.
 			names(i) = s.name
