@@ -108,8 +108,8 @@ Public Class OfficeCodeBehind
 
 	Private Sub cbb_Click(ByVal Ctrl As Microsoft.Office.Core.CommandBarButton, ByRef CancelDefault As Boolean) Handles cbb.Click
 		Dim i as integer
-		Dim n As Object = ThisWorkbook.Worksheets.Count
-		Dim names As Array = Array.CreateInstance(GetType(String), ThisWorkbook.Worksheets.Count)
+		Dim n As Integer = ThisWorkbook.Worksheets.Count
+		Dim names(n - 1) As String
 		Dim s As Excel.Worksheet
 		For Each s In ThisWorkbook.Worksheets
 			' Index counts chart sheets too, so the worksheets are counted here, the first in slot 0.
