@@ -19,6 +19,11 @@ Namespace Microsoft.Office.Core
         msoButtonCaption
     End Enum
 
+    Public Enum MsoBarProtection
+        msoBarNoProtection
+        msoBarNoCustomize
+    End Enum
+
     Public Enum MsoDocProperties
         msoPropertyTypeBoolean
     End Enum
@@ -46,7 +51,7 @@ Namespace Microsoft.Office.Core
         Public ReadOnly Property Name As String
         Public ReadOnly Property Position As MsoBarPosition
         Public ReadOnly Property Controls As New CommandBarControls
-        Public Property Protection As Integer
+        Public Property Protection As MsoBarProtection
         Public Property Visible As Boolean
         Public Property Enabled As Boolean = True
 

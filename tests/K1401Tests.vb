@@ -30,7 +30,7 @@ Public Class K1401Tests
 
         Dim bar = App.CommandBars("K14_01")
         Assert.Equal(MsoBarPosition.msoBarBottom, bar.Position)
-        Assert.Equal(1, bar.Protection)
+        Assert.Equal(MsoBarProtection.msoBarNoCustomize, bar.Protection)
         Assert.True(bar.Visible)
         Assert.Equal(MsoButtonStyle.msoButtonIcon, Button().Style)
         Assert.Equal(18, Button().FaceId)

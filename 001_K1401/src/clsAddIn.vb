@@ -64,7 +64,7 @@ Public Class clsAddIn : Implements Extensibility.IDTExtensibility2
         cbcAct = cb.Controls.Add(Office.MsoControlType.msoControlDropdown, , , , True)
 
 
-        cb.Protection = 1
+        cb.Protection = Office.MsoBarProtection.msoBarNoCustomize
         cb.Visible = True
 
         FillComboBox()
