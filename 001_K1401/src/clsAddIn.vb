@@ -141,8 +141,7 @@ Public Class clsAddIn : Implements Extensibility.IDTExtensibility2
     Private Sub cbcAct_Change(ByVal Ctrl As Microsoft.Office.Core.CommandBarComboBox) Handles cbcAct.Change
 
         ' Workbook names are unique among open workbooks, so the shown name finds exactly one.
-        Dim temp As Excel.Workbook = applicationObject.Workbooks.Item(cbcAct.List(cbcAct.ListIndex))
-        temp.Activate()
+        applicationObject.Workbooks.Item(cbcAct.List(cbcAct.ListIndex)).Activate()
 
     End Sub
 
