@@ -67,8 +67,8 @@ Public Class clsK14_04
     Private ReadOnly Property SmartDocXmlTypeCount() _
                     As Integer Implements ISmartDocument.SmartDocXmlTypeCount
         Get
-            ' Must equal the number of cases in SmartDocXmlTypeName. Type IDs are requested from 1 up
-            ' to this count, and an ID without a case returns Nothing.
+            ' Must equal the number of cases in SmartDocXmlTypeName. Type IDs are requested from 1
+            ' up to this count, and an ID without a case returns Nothing.
             Return cintNumberOfTypeNames
         End Get
     End Property
